@@ -272,6 +272,7 @@ Friend Class UDChain
         Dim lPrimObj As IUDPrimaryObject = lSnapsHot.PrimaryObject
         Dim lArgs As New UDDeSerializeStepEventArgs(lSnapsHot, lPrimObj)
         lPrimObj.RaiseEventRestoreStep(lArgs)
+        mController.RaiseEventDeSerializeStep(lArgs)
         RaiseEvent ChainChanged(Me)
     End Sub
     ''' <summary>
