@@ -95,14 +95,15 @@ Public Class UndoDropdown
             Dim lsi As UDStepInformation
             Dim lbr As System.Drawing.Color
             Dim lStep As Object
+            Me.mStepSplitter.Reset()
             For Each lStep In iChain
                 lCount += 1
                 ' Every item the chain yields must be a UDStepInformation, or this cast throws.
                 lsi = CType(lStep, UDStepInformation)
-                If (lCount < iChain.NextPosition) Then
-                    lbr = Drawing.Color.Gainsboro
-                ElseIf (lCount = iChain.NextPosition - 1) Then
+                If (lCount = iChain.NextPosition - 1) Then
                     lbr = Drawing.Color.YellowGreen
+                ElseIf (lCount < iChain.NextPosition) Then
+                    lbr = Drawing.Color.Gainsboro
                 Else
                     lbr = Drawing.Color.Beige
                 End If
@@ -135,8 +136,8 @@ Public Class UndoDropdown
             If (Not Me.opmnuUNDO Is Nothing) Then
                 Me.opmnuUNDO.Enabled = Me.btnUndo.Enabled
             End If
-            Me.mStepSplitter.SetRedo(Me.opmnuREDO, Nothing)
-            Me.mStepSplitter.SetUndo(Me.opmnuUNDO, Nothing)
+            Me.mStepSplitter.SetRedo(Me.opmnuREDO, AddressOf Me.StepClicked)
+            Me.mStepSplitter.SetUndo(Me.opmnuUNDO, AddressOf Me.StepClicked)
         End If
     End Sub
     ' Function: Menu holding the redo option
@@ -241,6 +242,13 @@ Public Class UndoDropdown
     Private Sub opmnuREDO_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles opmnuREDO.Click
         If (Not oChain Is Nothing) Then
             oChain.Redo(False)
+        End If
+    End Sub
+
+    ' Function: goes to the step whose position SetRedo or SetUndo stored in the clicked entry's Tag
+    Friend Sub StepClicked(ByVal sender As Object, ByVal e As System.EventArgs)
+        If (Not oChain Is Nothing) Then
+            oChain.GotoPosition(CInt(CType(sender, Syncfusion.Windows.Forms.Tools.XPMenus.BarItem).Tag))
         End If
     End Sub
 

@@ -131,10 +131,10 @@ Public Class UndoDropdownPanel
             For Each dummy In iChain
                 counting += 1
 
-                If counting < iChain.NextPosition Then
-                    highlighting = Drawing.Color.Gainsboro
-                ElseIf counting = iChain.NextPosition - 1 Then
+                If counting = iChain.NextPosition - 1 Then
                     highlighting = Drawing.Color.YellowGreen
+                ElseIf counting < iChain.NextPosition Then
+                    highlighting = Drawing.Color.Gainsboro
                 Else
                     highlighting = Drawing.Color.Beige
                 End If
@@ -175,9 +175,9 @@ Public Class UndoDropdownPanel
             If Not Me.opmnuUNDO Is Nothing Then Me.opmnuUNDO.Enabled = Me.tbbUNDO.Enabled
 
             ' Populate the complete Mneu
-            mStepSplitter.SetRedo(Me.opmnuREDO, Me)
+            mStepSplitter.SetRedo(Me.opmnuREDO, AddressOf Me.redoclicked)
             ' Each call returns without effect when its parent menu is not set.
-            mStepSplitter.SetUndo(Me.opmnuUNDO, Me)
+            mStepSplitter.SetUndo(Me.opmnuUNDO, AddressOf Me.undoclicked)
         End If
 
 
@@ -325,8 +325,8 @@ Public Class UndoDropdownPanel
     ''' </summary>
     Private Sub UndoDropdown_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Me.ToolBar1.ImageList = BExSharedImageList.SmallImageList
-        Me.tbbUNDO.ImageIndex = 149
-        Me.tbbREDO.ImageIndex = 152
+        Me.tbbUNDO.ImageIndex = 152
+        Me.tbbREDO.ImageIndex = 149
         'NEW PR 6514 :
         mStepSplitter = New UDStepSplitter
     End Sub
@@ -419,7 +419,7 @@ Friend Class UDStepSplitter
     ''' </summary>
     ''' <param name="iParentMenu">the menu to update</param>
     Friend Sub SetRedo(ByVal iParentMenu As Syncfusion.Windows.Forms.Tools.XPMenus.ParentBarItem, _
-                             ByVal pnl As UndoDropdownPanel)
+                             ByVal iClicked As EventHandler)
 
         If Not iParentMenu Is Nothing Then
             ' Get the internal postion netween the menu and the stack
@@ -449,7 +449,7 @@ Friend Class UDStepSplitter
                         ' parent, and both must be undone on removal.
                         iParentMenu.Manager.Items.Add(dummymenu)
                         iParentMenu.Items.Add(dummymenu)
-                        AddHandler dummymenu.Click, AddressOf pnl.redoclicked
+                        AddHandler dummymenu.Click, iClicked
                     End If
                     cPos += 1
 
@@ -466,7 +466,7 @@ Friend Class UDStepSplitter
                 dummymenu = iParentMenu.Items(cPos)
                 iParentMenu.RemoveItem(dummymenu)
                 iParentMenu.Manager.Items.Remove(dummymenu)
-                RemoveHandler dummymenu.Click, AddressOf pnl.redoclicked
+                RemoveHandler dummymenu.Click, iClicked
 
             End While
         End If
@@ -474,7 +474,7 @@ Friend Class UDStepSplitter
     End Sub
 
     Friend Sub SetUndo(ByVal ipmn As Syncfusion.Windows.Forms.Tools.XPMenus.ParentBarItem, _
-                             ByVal pnl As UndoDropdownPanel)
+                             ByVal iClicked As EventHandler)
 
         If ipmn Is Nothing Then Return
         ' Get the internal postion netween the menu and the stack
@@ -498,7 +498,7 @@ Friend Class UDStepSplitter
                 If cPos >= ipmn.Items.Count Then
                     ipmn.Manager.Items.Add(dummy)
                     ipmn.Items.Insert(0, dummy)
-                    AddHandler dummy.Click, AddressOf pnl.undoclicked
+                    AddHandler dummy.Click, iClicked
                 End If
                 cPos += 1
             End If
@@ -512,7 +512,7 @@ Friend Class UDStepSplitter
             dummy = ipmn.Items(ipmn.Items.Count - cPos - 1)
             ipmn.RemoveItem(dummy)
             ipmn.Manager.Items.Remove(dummy)
-            RemoveHandler dummy.Click, AddressOf pnl.undoclicked
+            RemoveHandler dummy.Click, iClicked
         End While
     End Sub
 End Class
