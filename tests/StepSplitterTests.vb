@@ -1,5 +1,3 @@
-Imports Syncfusion.Windows.Forms.Tools.XPMenus
-
 Public Class StepSplitterTests
 
     <Fact>
