@@ -19,7 +19,7 @@ Public Class TextDocument
     End Sub
 
     Public Sub RecordStep()
-        Dim lStep As UDSerializeStepEventArgs = UDController.MakeNewSnapshot(Me, ChainID, "Text: &1", New Object() {Box.Text})
+        Dim lStep As UDSerializeStepEventArgs = UDController.MakeNewSnapshot(Me, 1, "Text: &1", New Object() {Box.Text})
         lStep.AddContext(Box, Box.Text)
         StoreStep(lStep)
     End Sub
