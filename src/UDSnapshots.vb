@@ -243,8 +243,10 @@ Friend Class UDChain
         Log.Trace.Assert(NextPosition < Count, "Attempt Redo w.o. Object on ChainID=" & ChainID.ToString & _
            " NextPosition" & NextPosition.ToString & " Count=" & Count.ToString)
         ' After an undo, NextPosition is the index of the step just undone, so redo restores
-        ' that index and moves NextPosition one further.
+        ' that index, moves NextPosition one further and returns that snapshot.
+        Dim lSnapShot As UDSnapShot = Item(NextPosition)
         GotoPositionGlobal(NextPosition, iGlobal)
+        Return lSnapShot
     End Function
     Public Sub Undo(Optional ByVal iGlobal As Boolean = False)
         Log.Trace.Assert(NextPosition > 1, "Attempt Redo w.o. Object on ChainID=" & ChainID.ToString & _

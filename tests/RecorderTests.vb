@@ -47,11 +47,13 @@ Public Class RecorderTests
         Assert.Equal("one", lDoc.Text)
         lPanel.REDO_CLICK()
         Assert.Equal("two", lDoc.Text)
+        lPanel.UNDO_CLICK()
+        Assert.Same(lPanel.CurrentChain(1), lPanel.CurrentChain.Redo())
         ' The newest step is on top of the list; picking it goes to that step.
         lPanel.cmbAll.SelectedIndex = 0
         Assert.Equal("three", lDoc.Text)
 
-        Assert.Equal(4, lDoc.Restored.Count)
+        Assert.Equal(6, lDoc.Restored.Count)
         Assert.Equal(lDoc.Restored, lDeSerialized)
         Assert.Same(lDoc, lDeSerialized(0).PrimaryObject)
     End Sub

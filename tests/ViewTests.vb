@@ -65,6 +65,7 @@ Public Class ViewTests
 
             lView.btnUndo.PerformClick()
             Assert.Equal("two", lDoc.Text)
+            Assert.Equal(New Color() {Color.Beige, Color.YellowGreen, Color.Gainsboro}, ListColors(lView.cmbAll))
             Assert.True(lView.btnRedo.Enabled And lRedo.Enabled)
             Assert.Equal(New String() {"1 Set three"}, MenuTexts(lRedo))
             Assert.Equal(New String() {"1 Set two", "1 Set one"}, MenuTexts(lUndo))
