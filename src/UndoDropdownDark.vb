@@ -179,7 +179,7 @@ Public Class UndoDropdownDark
     Protected otbbUNDO As Forms.ToolBarButton
 
 #End Region
-    Private Sub UndoDropdown_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
+    Private Sub UndoDropdownDark_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
         Me.btnRedo.Image = Common.BExSharedImageList.SmallImageList.Images(149)
         Me.btnUndo.Image = Common.BExSharedImageList.SmallImageList.Images(152)
     End Sub

@@ -323,7 +323,7 @@ Public Class UndoDropdownPanel
     ''' This handler replaces the splitter, so entries from a SetData run before Load are gone until
     ''' the next SetData.
     ''' </summary>
-    Private Sub UndoDropdown_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub UndoDropdownPanel_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Me.ToolBar1.ImageList = BExSharedImageList.SmallImageList
         Me.tbbUNDO.ImageIndex = 152
         Me.tbbREDO.ImageIndex = 149
