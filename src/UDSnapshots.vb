@@ -266,13 +266,13 @@ Friend Class UDChain
         End If
     End Sub
     Public Sub GotoPosition(ByVal iPos As Integer)
-        Dim lSnapsHot As UDSnapShot = Item(iPos)
+        Dim lSnapShot As UDSnapShot = Item(iPos)
 
-        'Control where next SnapsHot will be stored.
+        'Control where next SnapShot will be stored.
         NextPosition = iPos + 1
 
-        Dim lPrimObj As IUDPrimaryObject = lSnapsHot.PrimaryObject
-        Dim lArgs As New UDDeSerializeStepEventArgs(lSnapsHot, lPrimObj)
+        Dim lPrimObj As IUDPrimaryObject = lSnapShot.PrimaryObject
+        Dim lArgs As New UDDeSerializeStepEventArgs(lSnapShot, lPrimObj)
         lPrimObj.RaiseEventRestoreStep(lArgs)
         mController.RaiseEventDeSerializeStep(lArgs)
         RaiseEvent ChainChanged(Me)

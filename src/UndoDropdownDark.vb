@@ -55,14 +55,14 @@ Public Class UndoDropdownDark
 
         If iChain IsNot Nothing Then
             oChainNextPosition = iChain.NextPosition
-            Dim oSAI As UDStepInformation
-            Dim mText As String
+            Dim lStepInfo As UDStepInformation
+            Dim lText As String
             Dim lColor As Color
             Dim lIndex As Integer = -1
             Dim lObj As Object
             For Each lObj In iChain
                 lIndex = lIndex + 1
-                oSAI = CType(lObj, UDStepInformation)
+                lStepInfo = CType(lObj, UDStepInformation)
                 ' The current step is drawn YellowGreen, earlier applied steps Gainsboro and steps
                 ' that can be redone Beige.
                 If lIndex = iChain.NextPosition - 1 Then
@@ -73,8 +73,8 @@ Public Class UndoDropdownDark
                     lColor = Color.Beige
                 End If
 
-                mText = BExTextServices.ReplaceSAPParameters(oSAI.OperationText, oSAI.Parameters)
-                cmbAll.Add(0, New BExComboItem(oSAI.UserPosition.ToString(), UndoDropdownPanel.MakeUserString(oSAI, mText), lColor), oSAI.UserPosition.ToString)
+                lText = BExTextServices.ReplaceSAPParameters(lStepInfo.OperationText, lStepInfo.Parameters)
+                cmbAll.Add(0, New BExComboItem(lStepInfo.UserPosition.ToString(), UndoDropdownPanel.MakeUserString(lStepInfo, lText), lColor), lStepInfo.UserPosition.ToString)
             Next
             ' While this flag is set, the SelectedIndexChanged handler does not call GotoPosition,
             ' so showing the position does not move the chain again.

@@ -120,7 +120,7 @@ Public Class UndoDropdownPanel
             Me.oChainNextPosition = iChain.NextPosition
 
             Dim counting As Integer = -1
-            Dim dummy As UDStepInformation
+            Dim stepInfo As UDStepInformation
 
             Dim highlighting As Drawing.Color
 
@@ -128,7 +128,7 @@ Public Class UndoDropdownPanel
 
             ' Items are inserted at index 0, so the dropdown lists the newest step first: the step
             ' counted as k ends up at index Count - 1 - k.
-            For Each dummy In iChain
+            For Each stepInfo In iChain
                 counting += 1
 
                 If counting = iChain.NextPosition - 1 Then
@@ -139,11 +139,11 @@ Public Class UndoDropdownPanel
                     highlighting = Drawing.Color.Beige
                 End If
                 ' The same text is shown in the dropdown and in the undo and redo menus.
-                Dim operationText As String = BExTextServices.ReplaceSAPParameters(dummy.OperationText, dummy.Parameters)
-                Dim ocmbitm As New com.sap.bi.et.wad.ui.Controls.BExComboItem(dummy.UserPosition.ToString, MakeUserString(dummy, operationText), highlighting)
-                Me.cmbAll.Add(0, ocmbitm, dummy.UserPosition.ToString)
+                Dim operationText As String = BExTextServices.ReplaceSAPParameters(stepInfo.OperationText, stepInfo.Parameters)
+                Dim ocmbitm As New com.sap.bi.et.wad.ui.Controls.BExComboItem(stepInfo.UserPosition.ToString, MakeUserString(stepInfo, operationText), highlighting)
+                Me.cmbAll.Add(0, ocmbitm, stepInfo.UserPosition.ToString)
 
-                mStepSplitter.Add(dummy.UserPosition, MakeUserString(dummy, operationText))
+                mStepSplitter.Add(stepInfo.UserPosition, MakeUserString(stepInfo, operationText))
             Next
 
             mUpdating = True
@@ -425,7 +425,7 @@ Friend Class UDStepSplitter
             ' Get the internal postion netween the menu and the stack
             Dim cPos As Integer = 0
             Dim vals() As Object
-            Dim dummymenu As Syncfusion.Windows.Forms.Tools.XPMenus.BarItem
+            Dim menuItem As Syncfusion.Windows.Forms.Tools.XPMenus.BarItem
 
             ' Update the children of the Parent
             If iParentMenu Is Nothing OrElse iParentMenu.Items Is Nothing Then
@@ -437,19 +437,19 @@ Friend Class UDStepSplitter
             For Each vals In Me.mList
                 If CType(vals(0), Integer) >= Me.mPosition Then
                     If cPos >= iParentMenu.Items.Count Then
-                        dummymenu = New Syncfusion.Windows.Forms.Tools.XPMenus.BarItem
+                        menuItem = New Syncfusion.Windows.Forms.Tools.XPMenus.BarItem
                     Else
-                        dummymenu = iParentMenu.Items(cPos)
+                        menuItem = iParentMenu.Items(cPos)
                     End If
-                    dummymenu.Text = CType(vals(1), String)
-                    dummymenu.Tag = vals(0) ' We store the step(Integer) in the Tag
+                    menuItem.Text = CType(vals(1), String)
+                    menuItem.Tag = vals(0) ' We store the step(Integer) in the Tag
                     ' increment the position
                     If cPos >= iParentMenu.Items.Count Then
                         ' A new item is registered with the Manager as well as added to the
                         ' parent, and both must be undone on removal.
-                        iParentMenu.Manager.Items.Add(dummymenu)
-                        iParentMenu.Items.Add(dummymenu)
-                        AddHandler dummymenu.Click, iClicked
+                        iParentMenu.Manager.Items.Add(menuItem)
+                        iParentMenu.Items.Add(menuItem)
+                        AddHandler menuItem.Click, iClicked
                     End If
                     cPos += 1
 
@@ -463,42 +463,42 @@ Friend Class UDStepSplitter
             ' cPos does not advance; the loop relies on RemoveItem shrinking Items until its Count
             ' equals cPos.
             While cPos < iParentMenu.Items.Count
-                dummymenu = iParentMenu.Items(cPos)
-                iParentMenu.RemoveItem(dummymenu)
-                iParentMenu.Manager.Items.Remove(dummymenu)
-                RemoveHandler dummymenu.Click, iClicked
+                menuItem = iParentMenu.Items(cPos)
+                iParentMenu.RemoveItem(menuItem)
+                iParentMenu.Manager.Items.Remove(menuItem)
+                RemoveHandler menuItem.Click, iClicked
 
             End While
         End If
 
     End Sub
 
-    Friend Sub SetUndo(ByVal ipmn As Syncfusion.Windows.Forms.Tools.XPMenus.ParentBarItem, _
+    Friend Sub SetUndo(ByVal iParentMenu As Syncfusion.Windows.Forms.Tools.XPMenus.ParentBarItem, _
                              ByVal iClicked As EventHandler)
 
-        If ipmn Is Nothing Then Return
+        If iParentMenu Is Nothing Then Return
         ' Get the internal postion netween the menu and the stack
         Dim cPos As Integer = 0
         Dim vals() As Object
-        Dim dummy As Syncfusion.Windows.Forms.Tools.XPMenus.BarItem
+        Dim menuItem As Syncfusion.Windows.Forms.Tools.XPMenus.BarItem
 
         ' Update the children of the Parent
         For Each vals In Me.mList
             ' Undo items fill the menu from the bottom up: the oldest step takes the last slot and
             ' new items are inserted at the top, so the newest undo step is listed first.
             If CType(vals(0), Integer) < Me.mPosition Then
-                If cPos >= ipmn.Items.Count Then
-                    dummy = New Syncfusion.Windows.Forms.Tools.XPMenus.BarItem
+                If cPos >= iParentMenu.Items.Count Then
+                    menuItem = New Syncfusion.Windows.Forms.Tools.XPMenus.BarItem
                 Else
-                    dummy = ipmn.Items(ipmn.Items.Count - cPos - 1)
+                    menuItem = iParentMenu.Items(iParentMenu.Items.Count - cPos - 1)
                 End If
-                dummy.Text = CType(vals(1), String)
-                dummy.Tag = vals(0) ' We store the step(Integer) in the Tag
+                menuItem.Text = CType(vals(1), String)
+                menuItem.Tag = vals(0) ' We store the step(Integer) in the Tag
                 ' increment the position
-                If cPos >= ipmn.Items.Count Then
-                    ipmn.Manager.Items.Add(dummy)
-                    ipmn.Items.Insert(0, dummy)
-                    AddHandler dummy.Click, iClicked
+                If cPos >= iParentMenu.Items.Count Then
+                    iParentMenu.Manager.Items.Add(menuItem)
+                    iParentMenu.Items.Insert(0, menuItem)
+                    AddHandler menuItem.Click, iClicked
                 End If
                 cPos += 1
             End If
@@ -506,13 +506,13 @@ Friend Class UDStepSplitter
         Next
 
         ' Delete the rest
-        While cPos < ipmn.Items.Count
+        While cPos < iParentMenu.Items.Count
             ' Filled items occupy the last cPos slots, so surplus items are removed from just
             ' above them.
-            dummy = ipmn.Items(ipmn.Items.Count - cPos - 1)
-            ipmn.RemoveItem(dummy)
-            ipmn.Manager.Items.Remove(dummy)
-            RemoveHandler dummy.Click, iClicked
+            menuItem = iParentMenu.Items(iParentMenu.Items.Count - cPos - 1)
+            iParentMenu.RemoveItem(menuItem)
+            iParentMenu.Manager.Items.Remove(menuItem)
+            RemoveHandler menuItem.Click, iClicked
         End While
     End Sub
 End Class
