@@ -132,10 +132,9 @@ Public Class UDDeSerializeStepEventArgs
         PrimaryObject = iPrimaryObject
     End Sub
     Public Function GetMyContext(ByVal iInstance As Object) As Object
-        Dim lType As Type = iInstance.GetType
         ' The lookup key is the instance's hash code, so it finds the context only for an
         ' instance whose type and hash code match those used in AddContext.
-        Return Snapshot.GetMyContext(lType, iInstance.GetHashCode.ToString)
+        Return Snapshot.GetMyContext(iInstance.GetType, iInstance.GetHashCode.ToString)
     End Function
 End Class
 
@@ -147,10 +146,9 @@ Public Class UDSerializeStepEventArgs
         Snapshot = iSnapshot
     End Sub
     Public Sub AddContext(ByVal iInstance As Object, ByVal iContext As Object)
-        Dim lType As Type = iInstance.GetType
         ' The instance is keyed by type plus hash code, so the same instance must be passed to
         ' GetMyContext when the step is restored.
-        Snapshot.AddContext(New UDViewContext(lType, iInstance.GetHashCode.ToString, iContext))
+        Snapshot.AddContext(New UDViewContext(iInstance.GetType, iInstance.GetHashCode.ToString, iContext))
     End Sub
 End Class
 #End Region

@@ -140,8 +140,7 @@ Public Class UndoDropdownPanel
                 End If
                 ' The same text is shown in the dropdown and in the undo and redo menus.
                 Dim operationText As String = BExTextServices.ReplaceSAPParameters(stepInfo.OperationText, stepInfo.Parameters)
-                Dim ocmbitm As New com.sap.bi.et.wad.ui.Controls.BExComboItem(stepInfo.UserPosition.ToString, MakeUserString(stepInfo, operationText), highlighting)
-                Me.cmbAll.Add(0, ocmbitm, stepInfo.UserPosition.ToString)
+                Me.cmbAll.Add(0, New com.sap.bi.et.wad.ui.Controls.BExComboItem(stepInfo.UserPosition.ToString, MakeUserString(stepInfo, operationText), highlighting), stepInfo.UserPosition.ToString)
 
                 mStepSplitter.Add(stepInfo.UserPosition, MakeUserString(stepInfo, operationText))
             Next
@@ -354,16 +353,14 @@ Public Class UndoDropdownPanel
         If Not Me.oChain Is Nothing Then
             ' Tag holds the step position stored by SetRedo. The sender must be a BarItem, or the
             ' cast throws.
-            Dim cnt As Integer = CInt(CType(sender, Syncfusion.Windows.Forms.Tools.XPMenus.BarItem).Tag)
-            Me.oChain.GotoPosition(cnt)
+            Me.oChain.GotoPosition(CInt(CType(sender, Syncfusion.Windows.Forms.Tools.XPMenus.BarItem).Tag))
         End If
     End Sub
 
     Friend Sub undoclicked(ByVal sender As Object, ByVal e As System.EventArgs)
         If Not Me.oChain Is Nothing Then
             ' Same as redoclicked, with the Tag stored by SetUndo.
-            Dim cnt As Integer = CInt(CType(sender, Syncfusion.Windows.Forms.Tools.XPMenus.BarItem).Tag)
-            Me.oChain.GotoPosition(cnt)
+            Me.oChain.GotoPosition(CInt(CType(sender, Syncfusion.Windows.Forms.Tools.XPMenus.BarItem).Tag))
         End If
     End Sub
 
@@ -410,8 +407,7 @@ Friend Class UDStepSplitter
     ''' <param name="iPos">Postion value</param>
     ''' <param name="iStr">the corresponding Step key</param>
     Friend Sub Add(ByVal iPos As Integer, ByVal iStr As String)
-        Dim Vals() As Object = {iPos, iStr}
-        Me.mList.Add(Vals)
+        Me.mList.Add(New Object() {iPos, iStr})
     End Sub
 
     ''' <summary>
